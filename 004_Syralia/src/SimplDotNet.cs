@@ -582,9 +582,9 @@ internal unsafe partial class Module {
 namespace Syralia {
     /// <summary>
     /// Base class for the managed filter wrappers. Derived classes cast m_pSimplFilter to their own
-    /// native structure type and call Module with it. The constructor sets only the managed color
-    /// copies (black, alpha 255), and the Color getters return those copies rather than reading
-    /// native bytes 8 to 11.
+    /// native structure type and call Module with it. The constructor sets the managed color copies
+    /// (black, alpha 255) and allocates the native structure with that color at bytes 8 to 11; the
+    /// Color getters return the managed copies. Apply runs the derived class's Process on a frame.
     /// </summary>
     public class MSimplFilter {
         protected unsafe SimplFilter* m_pSimplFilter;
@@ -592,12 +592,16 @@ namespace Syralia {
         int m_Green;
         int m_Blue;
         int m_Alpha;
-        public MSimplFilter() {
+        public unsafe MSimplFilter() {
             this.m_Blue = 0;
             this.m_Green = 0;
             this.m_Red = 0;
             this.m_Alpha = 255;
+            this.m_pSimplFilter = Module.SimplFilter_Create(this.m_Red, this.m_Green, this.m_Blue, this.m_Alpha);
         }
+        unsafe ~MSimplFilter() { Module.free(Module.SimplFilter_Destroy(this.m_pSimplFilter, 0U)); }
+        public unsafe int Apply(System.IntPtr pBuffer, int Width, int Height) { return this.Process((byte*)pBuffer, Width, Height); }
+        protected virtual unsafe int Process(byte* pBuffer, int Width, int Height) { return 0; }
         public int ColorRed { get { return this.m_Red; } }
         public int ColorGreen { get { return this.m_Green; } }
         public int ColorBlue { get { return this.m_Blue; } }
@@ -605,6 +609,7 @@ namespace Syralia {
     }
 
     public class MSimplCanny : MSimplFilter {
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplCanny_Process((SimplFilter*)this.m_pSimplFilter, pBuffer, Width, Height); }
     }
 
     /// <summary>
@@ -630,14 +635,18 @@ namespace Syralia {
         /// Writes the same offset-40 int as Module.SimplAxe_SetSteps.
         /// </summary>
         public unsafe void SetSteps() { *(int*)((nint)this.m_pSimplFilter + 40) = this.m_nSteps; }
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplAxe_Process((SimplAxe*)this.m_pSimplFilter, pBuffer, Width, Height); }
     }
 
     internal class MSimplGDILine : MSimplFilter {
+        public unsafe MSimplGDILine() { *(int*)this.m_pSimplFilter = 3; }
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplGDILine_Process((SimplGDILine*)this.m_pSimplFilter, pBuffer, Width, Height); }
         public unsafe int Init(byte* pBuffer, int Width, int Height) { return Module.eu((SimplGDILine*)this.m_pSimplFilter, pBuffer, Width, Height); }
         public unsafe void DrawLine(int x1, int y1, int x2, int y2) { Module.ev((SimplGDILine*)this.m_pSimplFilter, x1, y1, x2, y2); }
     }
 
     public class MSimplGrayscale : MSimplFilter {
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplGrayscale_Process((SimplGrayscale*)this.m_pSimplFilter, pBuffer, Width, Height); }
     }
 
     public class MSimplGrid : MSimplFilter {
@@ -646,6 +655,7 @@ namespace Syralia {
         /// valid even for a read.
         /// </summary>
         public unsafe int Spacing { get { return *(int*)((nint)this.m_pSimplFilter + 40); } set { *(int*)((nint)this.m_pSimplFilter + 40) = value; } }
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplGrid_Process((SimplGrid*)this.m_pSimplFilter, pBuffer, Width, Height); }
     }
 
     /// <summary>
@@ -653,6 +663,7 @@ namespace Syralia {
     /// </summary>
     internal class MSimplLine : MSimplFilter {
         public unsafe void SetPos(int x1, int y1, int x2, int y2) { Module.SimplLine_SetPos((SimplLine*)this.m_pSimplFilter, x1, y1, x2, y2); }
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplLine_Process((SimplLine*)this.m_pSimplFilter, pBuffer, Width, Height); }
     }
 
     /// <summary>
@@ -661,6 +672,8 @@ namespace Syralia {
     /// </summary>
     public class MSimplText : MSimplFilter {
         System.Drawing.Font m_pFont;
+        public unsafe MSimplText() { *(int*)this.m_pSimplFilter = 2; }
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplText_Process((SimplText*)this.m_pSimplFilter, pBuffer, Width, Height); }
         public unsafe int Init(byte* pBuffer, int Width, int Height) { return Module.fk((SimplText*)this.m_pSimplFilter, pBuffer, Width, Height); }
         public unsafe void DrawTextA(int xPos, int yPos, sbyte* szString) { Module.SimplText_DrawText((SimplText*)this.m_pSimplFilter, xPos, yPos, szString); }
 
@@ -689,6 +702,11 @@ namespace Syralia {
         double m_dX;
         double m_dY;
         int m_Opacity;
+        /// <summary>
+        /// A new TGA filter shows its image fully opaque.
+        /// </summary>
+        public unsafe MSimplTGA() { *(int*)this.m_pSimplFilter = 1; this.Opacity = 255; }
+        protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplTGA_Process((SimplTGA*)this.m_pSimplFilter, pBuffer, Width, Height); }
 
         /// <summary>
         /// The managed name is replaced only when ge returns true; otherwise the getter keeps
