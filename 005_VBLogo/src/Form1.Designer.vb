@@ -20,6 +20,7 @@ Partial Class Form1
     'It can be modified using the Windows Form Designer.  
     'Do not modify it using the code editor.
     Private Sub InitializeComponent()
+        Dim VideoCogStream1 As Syralia.VideoCogStream = New Syralia.VideoCogStream
         Me.VideoCogControl1 = New Syralia.VideoCogControl
         Me.SuspendLayout()
         '
@@ -36,6 +37,12 @@ Partial Class Form1
         Me.VideoCogControl1.Playing = False
         Me.VideoCogControl1.Recording = False
         Me.VideoCogControl1.Size = New System.Drawing.Size(352, 264)
+        VideoCogStream1.GrabberEnabled = False
+        VideoCogStream1.Height = 1.0F
+        VideoCogStream1.Left = 0.0F
+        VideoCogStream1.Top = 0.0F
+        VideoCogStream1.Width = 1.0F
+        Me.VideoCogControl1.Streams.Add(VideoCogStream1)
         Me.VideoCogControl1.TabIndex = 0
         '
         'Form1
