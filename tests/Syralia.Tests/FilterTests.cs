@@ -141,13 +141,18 @@ public unsafe class FilterTests {
         Assert.InRange(drawn.Bottom, 18, 26);
         Assert.Contains((byte)0, frame);
 
-        // A new font and a larger frame: the text is built again and stays up from the bottom.
-        text.Font = new Font("DejaVu Sans", 40);
-        frame = Frame(200, 120, 255);
-        Apply(text, frame, 200, 120);
-        Rectangle larger = Changed(frame, 200, 120, 255);
-        Assert.InRange(larger.Y, 5, 10);
-        Assert.InRange(larger.Height, drawn.Height * 3 / 2, drawn.Height * 3);
+        // A new font is built for the next frame.
+        text.Font = new Font("DejaVu Sans", 30);
+        frame = Frame(100, 60, 255);
+        Apply(text, frame, 100, 60);
+        Rectangle larger = Changed(frame, 100, 60, 255);
+        Assert.InRange(larger.Height, drawn.Height * 5 / 4, drawn.Height * 2);
+
+        // A taller frame gets a new bitmap, with room for the text higher up.
+        text.Y = 50;
+        frame = Frame(100, 120, 255);
+        Apply(text, frame, 100, 120);
+        Assert.Equal(new Rectangle(larger.X, larger.Y + 45, larger.Width, larger.Height), Changed(frame, 100, 120, 255));
     }
 
     [Fact]
