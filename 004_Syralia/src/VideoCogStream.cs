@@ -49,11 +49,11 @@ namespace Syralia {
         void Open() {
             if (this.m_Control == null) return;
             this.Close();
+            this.Repaint();
             if (string.IsNullOrEmpty(this.m_Source)) return;
             try {
                 this.m_Decoder = new FfmpegSource(this.m_Source);
             } catch (System.IO.IOException) {
-                this.Repaint();
                 return;
             }
             this.m_Frame = new byte[this.m_Decoder.Width * this.m_Decoder.Height * 3];

@@ -13,7 +13,7 @@ enum { MAXOBJ = 4096 };
 typedef struct {
     int type;
     cairo_surface_t *surf;                  /* BITMAP */
-    int size, bold, italic, aa;             /* FONT */
+    int size;                               /* FONT */
     char face[64];
     void *bitmap, *font;                    /* DC: selected objects (NULL = none/default) */
     unsigned color;
@@ -129,9 +129,6 @@ void *CreateFontA(int height, int width, int escapement, int orientation, int we
     Obj *f = get(h, FONT);
     if (!f) return NULL;
     f->size = height ? abs(height) : 16;
-    f->bold = weight >= 600;
-    f->italic = italic != 0;
-    f->aa = quality == 3 ? CAIRO_ANTIALIAS_NONE : CAIRO_ANTIALIAS_DEFAULT;
     strncpy(f->face, face ? face : "", sizeof f->face - 1);
     return h;
 }
@@ -144,14 +141,8 @@ int TextOutA(void *hdc, int x, int y, const char *str, int len)
     if (!f) f = &def;  /* built-in default font: 16 px, normal, cairo's "sans" */
     char *buf = strndup(str, len > 0 ? len : 0);  /* Mono hands "ANSI" strings on as UTF-8 */
     cairo_t *cr = cairo_create(bm->surf);
-    cairo_select_font_face(cr, f->face[0] ? f->face : "sans",
-                           f->italic ? CAIRO_FONT_SLANT_ITALIC : CAIRO_FONT_SLANT_NORMAL,
-                           f->bold ? CAIRO_FONT_WEIGHT_BOLD : CAIRO_FONT_WEIGHT_NORMAL);
+    cairo_select_font_face(cr, f->face[0] ? f->face : "sans", CAIRO_FONT_SLANT_NORMAL, CAIRO_FONT_WEIGHT_NORMAL);
     cairo_set_font_size(cr, f->size);
-    cairo_font_options_t *opt = cairo_font_options_create();
-    cairo_font_options_set_antialias(opt, f->aa);
-    cairo_set_font_options(cr, opt);
-    cairo_font_options_destroy(opt);
     cairo_font_extents_t fe;
     cairo_text_extents_t te;
     cairo_font_extents(cr, &fe);
