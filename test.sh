@@ -5,4 +5,4 @@ cd "$(dirname "$0")"
 dotnet build Syralia.slnx
 ./run.sh
 runner=${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
-xvfb-run -a mono "$runner" tests/*/bin/Debug/*.Tests.dll -parallel none -noshadow
+MONO_CONFIG=$PWD/bin/mono.config xvfb-run -a mono "$runner" tests/*/bin/Debug/*.Tests.dll -parallel none -noshadow
