@@ -65,11 +65,17 @@ Public Class Form1
 
         Img.DrawPolygon(myPen, points)
 
-        ' PictureBox1 keeps this bitmap after the method returns, so only the Graphics is
-        ' disposed.
-        PictureBox1.Image = m_bmp
+        ' m_bmp draws on the grabber's buffer, which is reused after the method returns, so
+        ' PictureBox1 gets a copy with its own pixels, and the frame it showed before is disposed.
+        Dim OldImage As Image = PictureBox1.Image
+        PictureBox1.Image = New Bitmap(m_bmp)
+        If OldImage IsNot Nothing Then OldImage.Dispose()
 
         Img.Dispose()
+        m_bmp.Dispose()
+        Fnt.Dispose()
+        SBrush.Dispose()
+        myPen.Dispose()
 
     End Sub
 
