@@ -331,17 +331,17 @@ internal unsafe partial class Module {
         int x2 = *(int*)((nint)line + 48);
         int y1;
         int x1 = *(int*)((nint)line + 40);
-        // A vertical line gets slope 0, and span becomes the row count minus one. For example,
-        // (5,2)-(5,6) gives span 4 and offset 2, so rows 2 through 6 of column 5 are blended.
-        // Otherwise span starts equal to the slope.
+        // A vertical line gets slope 0, starts at its smaller y, and span becomes the row count
+        // minus one. For example, (5,2)-(5,6) and (5,6)-(5,2) both give span 4 and offset 2, so
+        // rows 2 through 6 of column 5 are blended. Otherwise span is the size of the slope.
         if (x2 == x1) {
             slope = 0.0;
-            y1 = *(int*)((nint)line + 44);
-            span = System.Math.Abs((double)(*(int*)((nint)line + 52) - y1));
+            y1 = System.Math.Min(*(int*)((nint)line + 44), *(int*)((nint)line + 52));
+            span = System.Math.Abs((double)(*(int*)((nint)line + 52) - *(int*)((nint)line + 44)));
         } else {
             y1 = *(int*)((nint)line + 44);
             slope = (*(int*)((nint)line + 52) - y1) / (double)(x2 - x1);
-            span = slope;
+            span = System.Math.Abs(slope);
         }
 
         int startX = *(int*)((nint)line + 40);
@@ -375,7 +375,7 @@ internal unsafe partial class Module {
                             if (slope == 0.0) {
                                     row = (int)(step + offset);
                             } else if (span == 0.0) {
-                                row = (int)offset;
+                                row = (int)(column * slope + offset);
                             } else {
                                 row = (int)(((step / span) + column) * slope + offset);
                             }
@@ -405,11 +405,10 @@ internal unsafe partial class Module {
                         }
                     } while (step <= span);
                 }
-                // For a sloped line, span is carried from one column to the next: the steps
-                // already taken are subtracted and the slope is added. A non-positive span makes
-                // the next column's step loop skip entirely.
+                // For a sloped line, each column covers the rows from its own y to the next
+                // column's y, and the column of the right endpoint only its own y.
                 if (slope != 0.0) {
-                    span = span - step + slope;
+                    span = column + 1 < System.Math.Max(x1, x2) ? System.Math.Abs(slope) : 0.0;
                 }
                 column++;
             } while (column <= right);

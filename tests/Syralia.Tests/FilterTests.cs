@@ -40,10 +40,18 @@ public unsafe class FilterTests {
             Module.SimplLine_Process((SimplLine*)line, p, 10, 5);
             Module.SimplLine_SetPos((SimplLine*)line, 5, 3, 5, 9);
             Module.SimplLine_Process((SimplLine*)line, p, 10, 5);
+            Module.SimplLine_SetPos((SimplLine*)line, 9, 4, 9, 3);
+            Module.SimplLine_Process((SimplLine*)line, p, 10, 5);
+            Module.SimplLine_SetPos((SimplLine*)line, 2, 0, 3, 1);
+            Module.SimplLine_Process((SimplLine*)line, p, 10, 5);
+            Module.SimplLine_SetPos((SimplLine*)line, 8, 0, 7, 1);
+            Module.SimplLine_Process((SimplLine*)line, p, 10, 5);
         }
+        // The sloped lines cover (2,0) (2,1) (3,1) and (7,1) (7,0) (8,0), written as x*10+y.
+        int[] sloped = { 20, 21, 31, 71, 70, 80 };
         for (int y = 0; y < 5; y++) {
             for (int x = 0; x < 10; x++) {
-                bool covered = y == 2 || (x == 5 && y >= 3);
+                bool covered = y == 2 || ((x == 5 || x == 9) && y >= 3) || Array.IndexOf(sloped, x * 10 + y) >= 0;
                 Assert.Equal(covered ? new byte[] { 75, 100, 150 } : new byte[] { 100, 100, 100 }, Pixel(guarded, 10, x, y));
             }
         }
