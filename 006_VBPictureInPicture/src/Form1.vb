@@ -34,6 +34,7 @@ Public Class Form1
             ' check.
             VideoCogControl1.Streams(0).Source = Dialog.DeviceCombo.Text
         End If
+        Dialog.Dispose()
     End Sub
 
     ''' <summary>
@@ -62,6 +63,7 @@ Public Class Form1
                 VideoCogControl1.Streams(1).Source = DeviceUrl
             End If
         End If
+        Dialog.Dispose()
     End Sub
 
     Private Sub MenuExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuExit.Click
@@ -104,23 +106,23 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' The stream 1 sliders index Streams(1), so they rely on Open Stream 1 having added that
-    ''' stream first.
+    ''' The stream 1 sliders index Streams(1), so they do nothing until Open Stream 1 has added that
+    ''' stream.
     ''' </summary>
     Private Sub TrackBarLeft1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarLeft1.Scroll
-        VideoCogControl1.Streams(1).Left = TrackBarLeft1.Value / 100
+        If VideoCogControl1.Streams.Count > 1 Then VideoCogControl1.Streams(1).Left = TrackBarLeft1.Value / 100
     End Sub
 
     Private Sub TrackBarTop1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarTop1.Scroll
-        VideoCogControl1.Streams(1).Top = TrackBarTop1.Value / 100
+        If VideoCogControl1.Streams.Count > 1 Then VideoCogControl1.Streams(1).Top = TrackBarTop1.Value / 100
     End Sub
 
     Private Sub TrackBarWidth1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarWidth1.Scroll
-        VideoCogControl1.Streams(1).Width = TrackBarWidth1.Value / 100
+        If VideoCogControl1.Streams.Count > 1 Then VideoCogControl1.Streams(1).Width = TrackBarWidth1.Value / 100
     End Sub
 
     Private Sub TrackBarHeight1_Scroll(ByVal sender As Object, ByVal e As System.EventArgs) Handles TrackBarHeight1.Scroll
-        VideoCogControl1.Streams(1).Height = TrackBarHeight1.Value / 100
+        If VideoCogControl1.Streams.Count > 1 Then VideoCogControl1.Streams(1).Height = TrackBarHeight1.Value / 100
     End Sub
 
 End Class

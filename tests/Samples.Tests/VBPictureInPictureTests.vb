@@ -16,6 +16,7 @@ Public Class VBPictureInPictureTests
             Answer(clip, "Cancel")
             file.MenuItems(1).PerformClick()
             Assert.Equal(1, video.Streams.Count)
+            Scroll(CType(form.Controls.Find("TrackBarLeft1", True)(0), TrackBar), 30)
             Answer(clip, "OK")
             file.MenuItems(0).PerformClick()
             Assert.Equal(clip, video.Streams(0).Source)
