@@ -108,26 +108,27 @@ internal unsafe partial class Module {
     [System.Security.SuppressUnmanagedCodeSecurity]
     public static extern int MessageBoxA(HWND__* p0, sbyte* p1, sbyte* p2, uint p3);
     /// <summary>
-    /// Advances the shared static seed with cl*(seed mod cm) - ck*(seed / cm), which has the form
-    /// of Schrage's method for a multiplicative congruential step. It returns seed/cj, so the
-    /// result depends on the call history since the last srand32.
+    /// Advances the shared static seed with multiplier*(seed mod quotient) -
+    /// remainder*(seed / quotient), which has the form of Schrage's method for a multiplicative
+    /// congruential step. It returns seed/modulus, so the result depends on the call history since
+    /// the last srand32.
     /// </summary>
     public static double drand32() {
-        int num;
-        num = Module.seed % Module.cm * Module.cl - Module.seed / Module.cm * Module.ck;
-        // A zero or negative result is wrapped by adding cj. For example, a num of -5 leaves the
-        // seed at cj - 5, and a num of exactly 0 sets the seed to cj, which makes this call return
-        // 1.0.
-        if (num > 0) {
-            Module.seed = num;
+        int next;
+        next = Module.seed % Module.quotient * Module.multiplier - Module.seed / Module.quotient * Module.remainder;
+        // A zero or negative result is wrapped by adding modulus. For example, a next of -5 leaves
+        // the seed at modulus - 5, and a next of exactly 0 sets the seed to modulus, which makes
+        // this call return 1.0.
+        if (next > 0) {
+            Module.seed = next;
         } else {
-            Module.seed = Module.cj + num;
+            Module.seed = Module.modulus + next;
         }
-        return (double)Module.seed / (double)Module.cj;
+        return (double)Module.seed / (double)Module.modulus;
     }
     /// <summary>
-    /// Sets the seed with no range check. With k = 0, the next drand32 computes num = 0, stores cj
-    /// and returns 1.0.
+    /// Sets the seed with no range check. With k = 0, the next drand32 computes next = 0, stores
+    /// modulus and returns 1.0.
     /// </summary>
     public static void srand32(int k) {
         Module.seed = k;
@@ -235,12 +236,12 @@ internal unsafe partial class Module {
         *(int*)((nint)axe + 40) = Steps;
     }
     /// <summary>
-    /// Calls eq on the filter and then frees the memory with delete only when bit 0 of flags is
-    /// set. The pointer is returned either way, so after a freeing call it must not be
-    /// dereferenced.
+    /// Calls SimplFilter_Destruct on the filter and then frees the memory with delete only when
+    /// bit 0 of flags is set. The pointer is returned either way, so after a freeing call it must
+    /// not be dereferenced.
     /// </summary>
     public static void* SimplFilter_Destroy(SimplFilter* filter, uint flags) {
-        eq(filter);
+        SimplFilter_Destruct(filter);
         if ((flags & 1U) != 0) { delete(filter); }
         return filter;
     }
@@ -458,12 +459,12 @@ internal unsafe partial class Module {
         return GetDIBits(*(HDC__**)((nint)text + 440), *(HBITMAP__**)((nint)text + 436), 0, (uint)Height, pBuffer, (tagBITMAPINFO*)((nint)text + 444), 0);
     }
     /// <summary>
-    /// Order matters. fk runs first with the caller's buffer, then the stored text is drawn into
-    /// the device context, and only then is the bitmap read back into pBuffer, so the returned
-    /// pixels include the text.
+    /// Order matters. SimplText_Init runs first with the caller's buffer, then the stored text is
+    /// drawn into the device context, and only then is the bitmap read back into pBuffer, so the
+    /// returned pixels include the text.
     /// </summary>
     public static int SimplText_Process(SimplText* text, byte* pBuffer, int Width, int Height) {
-        fk(text, pBuffer, Width, Height);
+        SimplText_Init(text, pBuffer, Width, Height);
 
         int xPosition = *(int*)((nint)text + 428);
         int yPosition = *(int*)((nint)text + 432);
@@ -640,8 +641,8 @@ namespace Syralia {
     internal class MSimplGDILine : MSimplFilter {
         public unsafe MSimplGDILine() { *(int*)this.m_pSimplFilter = 3; }
         protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplGDILine_Process((SimplGDILine*)this.m_pSimplFilter, pBuffer, Width, Height); }
-        public unsafe int Init(byte* pBuffer, int Width, int Height) { return Module.eu((SimplGDILine*)this.m_pSimplFilter, pBuffer, Width, Height); }
-        public unsafe void DrawLine(int x1, int y1, int x2, int y2) { Module.ev((SimplGDILine*)this.m_pSimplFilter, x1, y1, x2, y2); }
+        public unsafe int Init(byte* pBuffer, int Width, int Height) { return Module.SimplGDILine_Init((SimplGDILine*)this.m_pSimplFilter, pBuffer, Width, Height); }
+        public unsafe void DrawLine(int x1, int y1, int x2, int y2) { Module.SimplGDILine_DrawLine((SimplGDILine*)this.m_pSimplFilter, x1, y1, x2, y2); }
     }
 
     public class MSimplGrayscale : MSimplFilter {
@@ -673,7 +674,7 @@ namespace Syralia {
         System.Drawing.Font m_pFont;
         public unsafe MSimplText() { *(int*)this.m_pSimplFilter = 2; }
         protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplText_Process((SimplText*)this.m_pSimplFilter, pBuffer, Width, Height); }
-        public unsafe int Init(byte* pBuffer, int Width, int Height) { return Module.fk((SimplText*)this.m_pSimplFilter, pBuffer, Width, Height); }
+        public unsafe int Init(byte* pBuffer, int Width, int Height) { return Module.SimplText_Init((SimplText*)this.m_pSimplFilter, pBuffer, Width, Height); }
         public unsafe void DrawTextA(int xPos, int yPos, sbyte* szString) { Module.SimplText_DrawText((SimplText*)this.m_pSimplFilter, xPos, yPos, szString); }
 
         /// <summary>
@@ -708,10 +709,10 @@ namespace Syralia {
         protected override unsafe int Process(byte* pBuffer, int Width, int Height) { return Module.SimplTGA_Process((SimplTGA*)this.m_pSimplFilter, pBuffer, Width, Height); }
 
         /// <summary>
-        /// The managed name is replaced only when ge returns true; otherwise the getter keeps
-        /// returning the previous name.
+        /// The managed name is replaced only when SimplTGA_Load returns true; otherwise the getter
+        /// keeps returning the previous name.
         /// </summary>
-        public unsafe string Filename { get { return this.m_strFilename; } set { sbyte* p0; System.IntPtr p2 = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value); System.IntPtr p1 = p2; p0 = (sbyte*)p1.ToPointer(); if (Module.ge((SimplTGA*)this.m_pSimplFilter, p0)) { this.m_strFilename = value; } System.IntPtr p3 = new System.IntPtr((void*)p0); System.Runtime.InteropServices.Marshal.FreeHGlobal(p3); } }
+        public unsafe string Filename { get { return this.m_strFilename; } set { sbyte* p0; System.IntPtr p2 = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value); System.IntPtr p1 = p2; p0 = (sbyte*)p1.ToPointer(); if (Module.SimplTGA_Load((SimplTGA*)this.m_pSimplFilter, p0)) { this.m_strFilename = value; } System.IntPtr p3 = new System.IntPtr((void*)p0); System.Runtime.InteropServices.Marshal.FreeHGlobal(p3); } }
         /// <summary>
         /// Each coordinate setter pushes both coordinates, pairing the new value with the current
         /// managed copy of the other.
