@@ -120,7 +120,7 @@ namespace CSharpLogo
 		/// </summary>
 		private void FrameCallback(double SampleTime, IntPtr pBuffer, int BufferSize, int Width, int Height)
 		{
-			((Syralia.MSimplFilter)simplTGA).Apply(pBuffer, Width, Height);
+			simplTGA.Apply(pBuffer, Width, Height);
 		}
 
 		private void videoCogControl1_MouseDown(object sender, System.Windows.Forms.MouseEventArgs e)

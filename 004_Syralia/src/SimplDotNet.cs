@@ -124,7 +124,7 @@ internal unsafe partial class Module {
         } else {
             Module.seed = Module.modulus + next;
         }
-        return (double)Module.seed / (double)Module.modulus;
+        return (double)Module.seed / Module.modulus;
     }
     /// <summary>
     /// Sets the seed with no range check. With k = 0, the next drand32 computes next = 0, stores
@@ -151,13 +151,13 @@ internal unsafe partial class Module {
         return (float)System.Math.Atan2(_X, _Y);
     }
     public static float fabsf(float _X) {
-        return (float)System.Math.Abs(_X);
+        return System.Math.Abs(_X);
     }
     public static float atan2(float _Y, float _X) {
         return (float)System.Math.Atan2(_Y, _X);
     }
     public static float fabs(float _X) {
-        return (float)System.Math.Abs(_X);
+        return System.Math.Abs(_X);
     }
     /// <summary>
     /// Euclidean length: the sum of squares is formed in float and the square root is taken in
@@ -303,7 +303,7 @@ internal unsafe partial class Module {
                         // Weights byte 0 as blue (0.114), byte 1 as green (0.587) and byte 2 as
                         // red (0.299), then truncates toward zero. For example, B=0, G=0, R=255
                         // gives 76.245, which is stored as 76.
-                        gray = (byte)((int)((uint)(*pBuffer) * 0.114 + (uint)(*(pBuffer + 2)) * 0.299 + (uint)(*(pBuffer + 1)) * 0.587) & 0xFF);
+                        gray = (byte)((int)(*pBuffer * 0.114 + *(pBuffer + 2) * 0.299 + *(pBuffer + 1) * 0.587) & 0xFF);
                         *(pBuffer + 2) = gray;
                         *(pBuffer + 1) = gray;
                         *pBuffer = gray;
@@ -345,15 +345,13 @@ internal unsafe partial class Module {
             span = System.Math.Abs(slope);
         }
 
-        int startX = *(int*)((nint)line + 40);
-
         // Offset is the y-intercept y1 - x1*slope. For a vertical line the slope is 0, so the
         // offset is simply y1.
-        offset = y1 - startX * slope;
+        offset = y1 - x1 * slope;
 
         // Orders the two x endpoints and clamps both to 0..Width. Width itself stays reachable,
         // and the inner bounds check stops it before any write.
-        if (startX > x2) {
+        if (x1 > x2) {
             left = x2;
             right = x1;
         } else {
@@ -540,17 +538,17 @@ internal unsafe partial class Module {
     /// 256 bytes when the text was stored through SetText.
     /// </summary>
     public static void SimplText_GetText(SimplText* text, sbyte* szOutText) {
-        SimplText* destCopy;
+        sbyte* pData;
         sbyte char1;
-        SimplText* src = (SimplText*)((byte*)text + 40);
-        destCopy = src;
-        // dest holds the distance between the output buffer and the source array, so adding it to
-        // each source address yields the matching output byte.
-        sbyte* dest = (sbyte*)((byte*)szOutText - (byte*)src);
+        sbyte* src = (sbyte*)((byte*)text + 40);
+        pData = src;
+        // distance runs from the source array to the output buffer, so adding it to each source
+        // address yields the matching output byte.
+        long distance = (byte*)szOutText - (byte*)src;
         do {
-            char1 = *(sbyte*)destCopy;
-            *((byte*)destCopy + (nint)dest) = (byte)char1;
-            destCopy = (SimplText*)((sbyte*)destCopy + 1);
+            char1 = *pData;
+            *(pData + distance) = char1;
+            pData++;
         } while (char1 != 0);
     }
     /// <summary>
@@ -682,12 +680,12 @@ namespace Syralia {
         /// has copied it. value.Size is truncated to an int, so 10.5 becomes 10. The new font takes
         /// effect only after SimplText_CreateFont runs.
         /// </summary>
-        public unsafe System.Drawing.Font Font { set { this.m_pFont = value; sbyte* p0; System.IntPtr p2 = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value.Name); System.IntPtr p1 = p2; p0 = (sbyte*)p1.ToPointer(); Module.SimplText_SetFontName((SimplText*)this.m_pSimplFilter, p0); Module.SimplText_SetFontSize((SimplText*)this.m_pSimplFilter, (int)value.Size); System.IntPtr p3 = new System.IntPtr((void*)p0); System.Runtime.InteropServices.Marshal.FreeHGlobal(p3); } get { return this.m_pFont; } }
+        public unsafe System.Drawing.Font Font { set { this.m_pFont = value; System.IntPtr name = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value.Name); Module.SimplText_SetFontName((SimplText*)this.m_pSimplFilter, (sbyte*)name); Module.SimplText_SetFontSize((SimplText*)this.m_pSimplFilter, (int)value.Size); System.Runtime.InteropServices.Marshal.FreeHGlobal(name); } get { return this.m_pFont; } }
         /// <summary>
         /// Write-only. The text is stored truncated to 255 ANSI bytes, and the temporary buffer is
         /// freed afterwards.
         /// </summary>
-        public unsafe string Text { set { sbyte* p0; System.IntPtr p2 = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value); System.IntPtr p1 = p2; p0 = (sbyte*)p1.ToPointer(); Module.SimplText_SetText((SimplText*)this.m_pSimplFilter, p0); System.IntPtr p3 = new System.IntPtr((void*)p0); System.Runtime.InteropServices.Marshal.FreeHGlobal(p3); } }
+        public unsafe string Text { set { System.IntPtr text = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value); Module.SimplText_SetText((SimplText*)this.m_pSimplFilter, (sbyte*)text); System.Runtime.InteropServices.Marshal.FreeHGlobal(text); } }
 
         public unsafe int X { get { return Module.SimplText_GetX((SimplText*)this.m_pSimplFilter); } set { Module.SimplText_SetX((SimplText*)this.m_pSimplFilter, value); } }
         public unsafe int Y { get { return Module.SimplText_GetY((SimplText*)this.m_pSimplFilter); } set { Module.SimplText_SetY((SimplText*)this.m_pSimplFilter, value); } }
@@ -712,7 +710,7 @@ namespace Syralia {
         /// The managed name is replaced only when SimplTGA_Load returns true; otherwise the getter
         /// keeps returning the previous name.
         /// </summary>
-        public unsafe string Filename { get { return this.m_strFilename; } set { sbyte* p0; System.IntPtr p2 = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value); System.IntPtr p1 = p2; p0 = (sbyte*)p1.ToPointer(); if (Module.SimplTGA_Load((SimplTGA*)this.m_pSimplFilter, p0)) { this.m_strFilename = value; } System.IntPtr p3 = new System.IntPtr((void*)p0); System.Runtime.InteropServices.Marshal.FreeHGlobal(p3); } }
+        public unsafe string Filename { get { return this.m_strFilename; } set { System.IntPtr name = System.Runtime.InteropServices.Marshal.StringToHGlobalAnsi(value); if (Module.SimplTGA_Load((SimplTGA*)this.m_pSimplFilter, (sbyte*)name)) { this.m_strFilename = value; } System.Runtime.InteropServices.Marshal.FreeHGlobal(name); } }
         /// <summary>
         /// Each coordinate setter pushes both coordinates, pairing the new value with the current
         /// managed copy of the other.
