@@ -179,46 +179,46 @@ internal unsafe partial class Module {
     /// by σ² × 6.283184.
     /// </summary>
     public static float meanGauss(float x, float sigma) {
-        float pSrc;
-        float pDst;
-        float pDstCopy;
-        float num;
+        float below;
+        float above;
+        float center;
+        float xAbove;
 
         if (sigma == 0.0f) {
-            pDstCopy = 0.0f;
+            center = 0.0f;
         } else {
-            pDstCopy = (float)System.Math.Exp(-(x * x) / (sigma * sigma * 2.0f));
+            center = (float)System.Math.Exp(-(x * x) / (sigma * sigma * 2.0f));
         }
-        num = x + 0.5f;
+        xAbove = x + 0.5f;
         if (sigma == 0.0f) {
-            pDst = 0.0f;
+            above = 0.0f;
         } else {
-            pDst = (float)System.Math.Exp(-(num * num) / (sigma * sigma * 2.0f));
+            above = (float)System.Math.Exp(-(xAbove * xAbove) / (sigma * sigma * 2.0f));
         }
-        pSrc = x - 0.5f;
+        below = x - 0.5f;
         if (sigma == 0.0f) {
-            pSrc = 0.0f;
+            below = 0.0f;
         } else {
-            pSrc = (float)System.Math.Exp(-(pSrc * pSrc) / (sigma * sigma * 2.0f));
+            below = (float)System.Math.Exp(-(below * below) / (sigma * sigma * 2.0f));
         }
         // With sigma zero, every sample is 0 and the final division is 0/0, so the result is NaN
         // rather than the 0 that gauss returns. Example: for x = 0 and σ = 1, the samples are
         // 0.8825, 1 and 0.8825, the mean is 0.9217, and the result is about 0.1467.
-        return (float)((float)((pSrc + pDstCopy + pDst) * 0.3333333333333333) / ((double)sigma * sigma * 6.283184));
+        return (float)((float)((below + center + above) * 0.3333333333333333) / ((double)sigma * sigma * 6.283184));
     }
     /// <summary>
     /// Derivative of gauss with respect to x: -x/σ² × exp(-x²/(2σ²)). For example, x = 1 and σ = 1
     /// give about -0.6065.
     /// </summary>
     public static float dGauss(float x, float sigma) {
-        float num;
+        float gaussian;
         if (sigma == 0.0f) {
-            num = 0.0f;
+            gaussian = 0.0f;
         } else {
-            num = (float)System.Math.Exp(-(x * x) / (sigma * sigma * 2.0f));
+            gaussian = (float)System.Math.Exp(-(x * x) / (sigma * sigma * 2.0f));
         }
-        // When sigma is zero, num is 0 and 0/0 makes the result NaN.
-        return -(num / (sigma * sigma) * x);
+        // When sigma is zero, gaussian is 0 and 0/0 makes the result NaN.
+        return -(gaussian / (sigma * sigma) * x);
     }
     /// <summary>
     /// Offset 40 is the same int that MSimplGrid.Spacing reads and writes directly.
@@ -386,7 +386,7 @@ internal unsafe partial class Module {
                             // Byte index of the pixel at (column, row). For example, Width 10, row
                             // 2 and column 3 give (2*10+3)*3 = 69.
                             index = (row * Width + column) * 3;
-                            int blue;
+                            int pixelBlue;
                             int red = *((byte*)line + 8);
                             int green = *((byte*)line + 9);
                             int alpha = *((byte*)line + 11);
@@ -394,8 +394,8 @@ internal unsafe partial class Module {
                             // example, alpha 128, color 200 and pixel 100 give 38400 >> 8 = 150.
                             // Alpha 255 with color 200 over pixel 0 gives 199, and alpha 0 leaves
                             // the pixel unchanged.
-                            blue = *(pBuffer + index);
-                            *(pBuffer + index) = (byte)(((*((byte*)line + 10) - blue) * alpha + blue * 256) >> 8);
+                            pixelBlue = *(pBuffer + index);
+                            *(pBuffer + index) = (byte)(((*((byte*)line + 10) - pixelBlue) * alpha + pixelBlue * 256) >> 8);
                             int pixelGreen = *(pBuffer + index + 1);
                             *(pBuffer + index + 1) = (byte)(((green - pixelGreen) * alpha + pixelGreen * 256) >> 8);
                             int pixelRed = *(pBuffer + index + 2);
